@@ -626,7 +626,7 @@ Partial Public Class frmMain
         a(1) = &H57
         a(2) = &H31
         a(3) = &H8A
-        a(4) = CByte(Day(Today))
+        a(4) = CByte(DateAndTime.Day(Today))
         a(5) = &H0
         a(6) = &H49
         a(7) = &HA
