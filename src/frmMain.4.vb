@@ -30,10 +30,10 @@ Partial Public Class frmMain
             a(7) = &HA
             a(8) = &HD
 
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
 
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             ' RxString is cleared first so that the terminator of an earlier reply cannot end this
             ' wait.
@@ -89,9 +89,9 @@ Partial Public Class frmMain
             a(7) = &HA
             a(8) = &HD
 
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -409,10 +409,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -435,10 +435,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -457,10 +457,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -479,10 +479,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -502,10 +502,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -524,10 +524,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -545,10 +545,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -571,10 +571,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -589,10 +589,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
@@ -612,10 +612,10 @@ Partial Public Class frmMain
         a(6) = &H49
         a(7) = &HA
         a(8) = &HD
+        RxString = ""
         SerialPort1.Write(a, 0, 9)
         Thread.Sleep(1)
         Application.DoEvents()
-        RxString = ""
         _100msCounter = 0
         Do Until RxString.Contains("0A 0D")
             Application.DoEvents()
@@ -631,10 +631,10 @@ Partial Public Class frmMain
         a(6) = &H49
         a(7) = &HA
         a(8) = &HD
+        RxString = ""
         SerialPort1.Write(a, 0, 9)
         Thread.Sleep(1)
         Application.DoEvents()
-        RxString = ""
         _100msCounter = 0
         Do Until RxString.Contains("0A 0D")
             Application.DoEvents()
@@ -652,10 +652,10 @@ Partial Public Class frmMain
         a(6) = &H49
         a(7) = &HA
         a(8) = &HD
+        RxString = ""
         SerialPort1.Write(a, 0, 9)
         Thread.Sleep(1)
         Application.DoEvents()
-        RxString = ""
         _100msCounter = 0
         Do Until RxString.Contains("0A 0D")
             Application.DoEvents()
@@ -671,10 +671,10 @@ Partial Public Class frmMain
         a(6) = &H49
         a(7) = &HA
         a(8) = &HD
+        RxString = ""
         SerialPort1.Write(a, 0, 9)
         Thread.Sleep(1)
         Application.DoEvents()
-        RxString = ""
         _100msCounter = 0
         Do Until RxString.Contains("0A 0D")
             Application.DoEvents()
@@ -691,10 +691,10 @@ Partial Public Class frmMain
             a(6) = &H49
             a(7) = &HA
             a(8) = &HD
+            RxString = ""
             SerialPort1.Write(a, 0, 9)
             Thread.Sleep(1)
             Application.DoEvents()
-            RxString = ""
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()

@@ -41,11 +41,11 @@ Partial Public Class frmMain
         tx(6) = 0
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
 
         _100msCounter = 0
 
@@ -153,11 +153,11 @@ Partial Public Class frmMain
         tx(6) = 0
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
 
         _100msCounter = 0
 
@@ -209,11 +209,11 @@ Partial Public Class frmMain
         tx(6) = 0
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
 
         _100msCounter = 0
 
@@ -267,11 +267,11 @@ Partial Public Class frmMain
         tx(6) = 0
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
 
         _100msCounter = 0
 
@@ -338,10 +338,10 @@ Partial Public Class frmMain
         tx(6) = 0
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
 
         While RxString.Contains("0A 0D") = False
@@ -388,9 +388,9 @@ Partial Public Class frmMain
         tx(6) = Asc("I")
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
-        RxString = ""
         _100msCounter = 0
 
         While RxString.Contains("0A 0D") = False
@@ -489,11 +489,11 @@ Partial Public Class frmMain
         tx(7) = &HA
         tx(8) = &HD
 
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
 
         Application.DoEvents()
 
-        RxString = ""
 
 
         _100msCounter = 0
@@ -595,10 +595,10 @@ Partial Public Class frmMain
         tx(6) = 0
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
 
         _100msCounter = 0
         While RxString.Contains("0A 0D") = False
@@ -647,11 +647,11 @@ Partial Public Class frmMain
         tx(7) = &HA
         tx(8) = &HD
 
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
         _100msCounter = 0
 
         While RxString.Contains("0A 0D") = False
@@ -755,11 +755,11 @@ Partial Public Class frmMain
         tx(7) = &HA
         tx(8) = &HD
 
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
         _100msCounter = 0
 
         While RxString.Contains("0A 0D") = False
@@ -813,11 +813,11 @@ Partial Public Class frmMain
         tx(7) = &HA
         tx(8) = &HD
 
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
         _100msCounter = 0
 
         While RxString.Contains("0A 0D") = False
@@ -868,10 +868,10 @@ Partial Public Class frmMain
         tx(6) = 0
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
 
         While RxString.Contains("0A 0D") = False
@@ -988,11 +988,11 @@ Partial Public Class frmMain
         tx(6) = 0
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
 
         _100msCounter = 0
 

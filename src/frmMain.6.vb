@@ -116,10 +116,10 @@ Partial Public Class frmMain
         buf(7) = &HA 'LF
         buf(8) = &HD 'CR
 
+        RxString = ""
         Me.SerialPort1.Write(buf, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
         ' The loop waits until the received text contains the LF CR pair written as "0A 0D". Once
         ' more than two timer ticks (over 200 ms) have passed, each pass also calls

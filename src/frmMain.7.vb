@@ -34,10 +34,10 @@ Partial Public Class frmMain
         DataPacket(6) = Asc(DeviceSerialMode)
         DataPacket(7) = AscW(vbLf)
         DataPacket(8) = AscW(vbCr)
+        RxString = ""
         SerialPort1.Write(DataPacket, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
         ' The reply arrives as hex text, and "0A 0D" is its LF CR terminator. DoEvents keeps the
         ' form processing messages while this loop waits.
@@ -285,10 +285,10 @@ Partial Public Class frmMain
         DataPacket(6) = Asc(DeviceSerialMode)
         DataPacket(7) = 10
         DataPacket(8) = 13
+        RxString = ""
         SerialPort1.Write(DataPacket, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
         While Not RxString.Contains("0A 0D")
             Application.DoEvents()
@@ -320,10 +320,10 @@ Partial Public Class frmMain
         DataPacket(6) = Asc(DeviceSerialMode)
         DataPacket(7) = 10
         DataPacket(8) = 13
+        RxString = ""
         SerialPort1.Write(DataPacket, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
         While Not RxString.Contains("0A 0D")
             Application.DoEvents()
