@@ -158,7 +158,7 @@ Partial Public Class frmMain
             Dim x As New SetTextCallback(AddressOf ReceivedText)
             Me.Invoke(x, New Object() {(text)})
         Else
-            Me.rtbReceived.Text = RxString
+            Me.rtbReceived.Text = [text]
         End If
 
 
