@@ -14,9 +14,10 @@ Partial Public Class frmMain
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Width = 1200
-        ' Must be set before SetupRegistersControls, which sizes its arrays from it; with 66 the
-        ' register tab gets 67 entries, 00h to 42h.
-        RegistersCount = 66
+        ' Must be set before SetupRegistersControls, which sizes its arrays from it; with 68 the
+        ' register tab gets 69 entries, 00h to 44h, enough for every product. SetupProduct shows
+        ' the chosen product's rows only.
+        RegistersCount = 68
 
         I2cAddress = False
 

@@ -1104,7 +1104,7 @@ Partial Public Class frmMain
         ' Every product button is reset to the control colour before the chosen one is painted
         ' green.
         SetupControlsForTesting()
-        ' Only the XGA and SXGA096 branches set RegistersCount here.
+        ' Each branch sets RegistersCount here.
         If DUT = "XGA" Then
             btnProdXGA.BackColor = Color.LawnGreen
             ExpectedByteCount = 7
@@ -1135,6 +1135,7 @@ Partial Public Class frmMain
             btnProdDSVGA.BackColor = Color.LawnGreen
             ExpectedByteCount = 7
             btnReadEEPROM.Text = "Read"
+            RegistersCount = 66
             cmbNumWafer.Visible = False
             txtNumWafer.Visible = True
             scrlBRT1.Minimum = 0
@@ -1145,6 +1146,10 @@ Partial Public Class frmMain
             lblScrl2.Text = "DIMCTL"
         End If
 
+        For ix As Integer = 0 To UBound(lblArray)
+            lblArray(ix).Visible = ix <= RegistersCount
+            txtBoxArray(ix).Visible = ix <= RegistersCount
+        Next ix
 
         ' This runs after the branch above, so the names and defaults are built for the newly set
         ' DUT and RegistersCount.
