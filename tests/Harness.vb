@@ -1,28 +1,37 @@
 Imports System.Reflection
+Imports DSVGA_SW
 
 ''' <summary>
 ''' Runs frmMain as the program does (its Load runs when it is shown) on a thread of its own, and
-''' answers the message boxes it opens, keeping their texts.
+''' answers the message boxes and dialogs it opens, keeping their texts. Behind COM1 sits the
+''' stand-in board, which keeps its state for the whole test run.
 ''' </summary>
 Public Class Harness
-    Public ReadOnly Form As DSVGA_SW.frmMain
+    Public ReadOnly Form As frmMain
     Public ReadOnly Messages As New List(Of String)
+    ''' <summary>The messages shown while frmMain loaded; Messages holds those shown after it.</summary>
+    Public StartUpMessages As String()
+    ''' <summary>The file name an open-file dialog is answered with.</summary>
+    Public DialogFile As String
 
-    Private Sub New(form As DSVGA_SW.frmMain)
+    Private Sub New(form As frmMain)
         Me.Form = form
     End Sub
 
-    Public Shared Sub Run(body As Action(Of Harness))
+    Public Shared Sub Run(body As Action(Of Harness), Optional choosePort As Boolean = True)
         Dim failure As Exception = Nothing
         Dim t As New Threading.Thread(
             Sub()
                 Try
-                    Dim h As New Harness(New DSVGA_SW.frmMain())
+                    Dim h As New Harness(New frmMain())
                     Dim answer As New Timer With {.Interval = 50}
                     AddHandler answer.Tick, AddressOf h.Answer
                     answer.Start()
                     h.Form.Show()
+                    h.StartUpMessages = h.Messages.ToArray()
+                    h.Messages.Clear()
                     Try
+                        If choosePort Then h.Form.cmbPort.SelectedIndex = 0
                         body(h)
                     Finally
                         answer.Stop()
@@ -38,13 +47,24 @@ Public Class Harness
         If failure IsNot Nothing Then Throw New Exception("UI thread failed", failure)
     End Sub
 
-    ''' <summary>Closes every form other than frmMain, pressing its Yes or OK button.</summary>
+    ''' <summary>Answers every form but frmMain: a file dialog with DialogFile, a message box with Yes or OK.</summary>
     Private Sub Answer(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If f Is Form Then Continue For
+            If f Is Form OrElse Not f.Visible Then Continue For
+            Dim buttons = f.Controls.OfType(Of Button)().ToDictionary(Function(b) b.Text.Replace("&", ""))
+            If buttons.ContainsKey("Open") Then
+                Form.OpenFileDialog1.FileName = DialogFile
+                f.Close()
+                Continue For
+            End If
             Messages.Add(MessageText(f))
-            Dim ok = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes" OrElse b.Text.Replace("&", "") = "OK")
-            If ok IsNot Nothing Then ok.PerformClick() Else f.Close()
+            If buttons.ContainsKey("Yes") Then
+                buttons("Yes").PerformClick()
+            ElseIf buttons.ContainsKey("OK") Then
+                buttons("OK").PerformClick()
+            Else
+                f.Close()
+            End If
         Next
     End Sub
 
@@ -57,18 +77,44 @@ Public Class Harness
 
     ''' <summary>A private field of frmMain.</summary>
     Public Function Field(Of T)(name As String) As T
-        Return CType(GetType(DSVGA_SW.frmMain).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Form), T)
+        Return CType(FieldInfo(name).GetValue(Form), T)
     End Function
 
-    Public Function Control(Of T As Control)(name As String) As T
-        Return CType(Form.Controls.Find(name, True).Single(), T)
-    End Function
-
-    Public Sub Click(name As String)
-        Control(Of Button)(name).PerformClick()
+    Public Sub SetField(name As String, value As Object)
+        FieldInfo(name).SetValue(Form, value)
     End Sub
 
-    Public Function Boxes(name As String) As String()
-        Return Field(Of TextBox())(name).Select(Function(b) If(b Is Nothing, Nothing, b.Text)).ToArray()
+    Private Shared Function FieldInfo(name As String) As FieldInfo
+        Return GetType(frmMain).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic)
     End Function
+
+    ''' <summary>Clicks a button as a user would: its tab page is brought to the front first.</summary>
+    Public Sub Click(button As Button)
+        Dim page = button.Parent
+        While page IsNot Nothing AndAlso TypeOf page IsNot TabPage
+            page = page.Parent
+        End While
+        If page IsNot Nothing Then Form.tabRegisters.SelectedTab = CType(page, TabPage)
+        button.PerformClick()
+    End Sub
+
+    ''' <summary>Raises a protected event method of a control, such as OnScroll or OnMouseClick.</summary>
+    Public Shared Sub Raise(control As Control, method As String, args As EventArgs)
+        Dim m = control.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {args.GetType()}, Nothing)
+        m.Invoke(control, {args})
+    End Sub
+
+    Public Function Boxes(name As String) As TextBox()
+        Return Field(Of TextBox())(name)
+    End Function
+
+    Public Function Texts(name As String) As String()
+        Return Boxes(name).Where(Function(b) b IsNot Nothing).Select(Function(b) b.Text).ToArray()
+    End Function
+
+    Public Shared Sub Fill(boxes As IEnumerable(Of TextBox), values As IEnumerable(Of String))
+        For Each pair In boxes.Zip(values, Function(b, v) New With {b, v})
+            pair.b.Text = pair.v
+        Next
+    End Sub
 End Class
