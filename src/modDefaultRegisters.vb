@@ -27,28 +27,26 @@ Module modDefaultRegisters
 	Public DefaultLUT(9) As String
 
     ''' <summary>
-    ''' Resets both values and names for slots 0 to 59. Values become "NA" and names become "".
+    ''' Resets both values and names for every slot. Values become "NA" and names become "".
     ''' </summary>
     Public Sub ClearDefaultsRegs()
         Dim Loop1 As Integer
 
-        ' The bound stops at 59, while SXGA096 and DSVGA write up to index 68. Slots 60 to 100
-        ' keep whatever an earlier product left. For example, after DSVGA followed by SXGA,
-        ' DefaultRegs(60) still reads "99" and DefaultRegNames(65) still reads "IDRF_BN".
-        For Loop1 = 0 To 59
+        ' SXGA096 and DSVGA write up to index 68, so every slot is cleared, or one product would
+        ' keep another's names and values.
+        For Loop1 = 0 To UBound(DefaultRegs)
             DefaultRegs(Loop1) = "NA"
             DefaultRegNames(Loop1) = ""
         Next
     End Sub
 
     ''' <summary>
-    ''' Resets values only, over the same 0 to 59 range, and leaves DefaultRegNames untouched. Slots
-    ''' 60 and above are not reset here either.
+    ''' Resets values only, over every slot, and leaves DefaultRegNames untouched.
     ''' </summary>
     Public Sub ClearDefaultRegValues()
         Dim Loop1 As Integer
 
-        For Loop1 = 0 To 59
+        For Loop1 = 0 To UBound(DefaultRegs)
             DefaultRegs(Loop1) = "NA"
         Next
     End Sub
@@ -260,7 +258,7 @@ Module modDefaultRegisters
     ''' Loads the nine-point gamma table into DefaultLUT(0) to DefaultLUT(8).
     ''' </summary>
     Public Sub SetDefaultLUT(ByVal Product As String)
-        ' This also resets DefaultRegs 0 to 59 to "NA". Calling SetDefaultLUT after
+        ' This also resets every DefaultRegs slot to "NA". Calling SetDefaultLUT after
         ' SetDefaultRegisterValues therefore discards the register defaults just loaded.
         ClearDefaultRegValues()
         ' Entries are hex text of two or three digits and rise strictly from first to last. "3FF"
@@ -279,8 +277,7 @@ Module modDefaultRegisters
 
     ''' <summary>
     ''' Loads the default values for one product. Product has to match one of the Case strings
-    ''' exactly. Any other string leaves slots 0 to 59 at "NA" from the clear below, and slots above
-    ''' 59 unchanged.
+    ''' exactly. Any other string leaves every slot at "NA" from the clear below.
     ''' </summary>
     Public Sub SetDefaultRegisterValues(ByVal Product As String)
         ' Clearing first makes every slot that a product does not list read "NA" instead of a
@@ -596,8 +593,7 @@ Module modDefaultRegisters
                 DefaultRegs(62) = "00"
                 DefaultRegs(63) = "00"
 
-            ' SXGA096 sets 69 values (0 to 68), but its names stop at 65. Slots 60 to 68 lie above
-            ' the range that ClearDefaultRegValues resets.
+            ' SXGA096 sets 69 values (0 to 68), but its names stop at 65.
             Case "SXGA096"
                 DefaultRegs(0) = "00"
                 DefaultRegs(1) = "03"
@@ -749,12 +745,11 @@ Module modDefaultRegisters
     ''' Loads the register names for one product. It first clears values as well as names, so it has
     ''' to run before SetDefaultRegisterValues. For example, calling SetDefaultRegisterValues("VGA")
     ''' and then SetDefaultRegistersNames("VGA") leaves every VGA value at 0 to 47 as "NA". An
-    ''' unmatched DUT leaves names 0 to 59 at "" and values 0 to 59 at "NA".
+    ''' unmatched DUT leaves every name at "" and every value at "NA".
     ''' </summary>
     Public Sub SetDefaultRegistersNames(ByVal DUT As String)
 
-        ' Both arrays are cleared only over slots 0 to 59. Names at 60 and above survive from an
-        ' earlier product whose table reaches that far.
+        ' Both arrays are cleared over every slot, so no name survives from an earlier product.
         Call ClearDefaultsRegs()
 
         Select Case DUT
