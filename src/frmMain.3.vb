@@ -281,7 +281,7 @@ Partial Public Class frmMain
             lblFPGAArray(i).Width = 90    'dynamic
             ' AutoSize overrides the width set above, so the label width follows the text.
             lblFPGAArray(i).AutoSize = True 'Autosize automatically changes the Width of label to accomadate text
-            lblFPGAArray(i).Anchor = Me.Left
+            lblFPGAArray(i).Anchor = AnchorStyles.Left
             If i < 16 Then
                 lblFPGAArray(i).Text = "0" & i.ToString("X") & "h: "
             Else
@@ -338,7 +338,7 @@ Partial Public Class frmMain
             lblGammaArray(i).BorderStyle = BorderStyle.Fixed3D   'Boarder style of the label - For debugging
             lblGammaArray(i).Width = 40    'dynamic
             lblGammaArray(i).Height = 20
-            lblGammaArray(i).Anchor = Me.Left
+            lblGammaArray(i).Anchor = AnchorStyles.Left
             lblGammaArray(i).Text = i.ToString("X") & ""
 
             lblGammaArray(i).Top = yvar
@@ -527,11 +527,11 @@ Partial Public Class frmMain
             Return ""
         End If
 
-        SerialTransmissionFlag = True   'No Serial transmission wile this processing is on-going
         'reset flag: SerialTransmissionFlag =  ,with error out.
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True   'No Serial transmission wile this processing is on-going
 
         ExpectedByteCount = 7
         ' Cleared before the write so terminator text left over from an earlier reply cannot end

@@ -10,7 +10,6 @@ Partial Public Class frmMain
         If SerialTransmissionFlag = True Then
             Exit Function
         Else
-            SerialTransmissionFlag = True
             ' DataReceived will not take bytes out of the port until at least this many are
             ' buffered.
             ExpectedByteCount = 7
@@ -19,6 +18,7 @@ Partial Public Class frmMain
             If Not (SerialPort1.IsOpen = True) Then
                 SerialPort1.Open()
             End If
+            SerialTransmissionFlag = True
 
             a(0) = &H43
             a(1) = &H35
@@ -41,6 +41,7 @@ Partial Public Class frmMain
                 Application.DoEvents()
                 If _100msCounter > 12 Then
                     ' Leaving here returns the Byte default of 0 instead of cnt + 1.
+                    SerialTransmissionFlag = False
                     Exit Function
                 End If
             Loop
@@ -71,13 +72,13 @@ Partial Public Class frmMain
         If RegAddr > &HFF Or RegAddr < &H0 Then
             Return ""
         Else
-            SerialTransmissionFlag = True
             ExpectedByteCount = 7
             Dim a(9) As Byte
 
             If Not (SerialPort1.IsOpen = True) Then
                 SerialPort1.Open()
             End If
+            SerialTransmissionFlag = True
 
             a(0) = &H43
             a(1) = &H41
@@ -95,6 +96,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Return CheckSerialResponseTime()
             Loop
 
             ReDim LowByte(1)
@@ -211,6 +213,7 @@ Partial Public Class frmMain
         txtNumWafer.Text = ""
         txtNumSerial.Text = ""
         For byteToConvert = 0 To 146
+            temp = ""
 
             'to avoid cross-talk error on DSVGA register initialization, Read index register first in order to avoid cross talk error
             If byteToConvert = 0 Then
@@ -269,9 +272,11 @@ Partial Public Class frmMain
                     temp8bitLowArrayValue = Hex2Dec(ReadOLEDEEPROM(byteToConvert))
                     txtRedGammaArray(REDGammaArrayCounter).Text = (temp8bitHighArrayValue * 256) + temp8bitLowArrayValue
                     REDGammaArrayCounter += 1
+                    temp = CStr(temp8bitLowArrayValue)
                     Msgs.Text = Msgs.Text & byteToConvert & " Gamma Low: " & temp8bitLowArrayValue & vbNewLine
                 Else
                     temp8bitHighArrayValue = Hex2Dec(ReadOLEDEEPROM(byteToConvert)) 'Stow the new most significant byte
+                    temp = CStr(temp8bitHighArrayValue)
                     Msgs.Text = Msgs.Text & byteToConvert & " Gamma High: " & temp8bitHighArrayValue & vbNewLine
                 End If
 
@@ -392,6 +397,12 @@ Partial Public Class frmMain
         Dim cnt As Byte
         Dim byteToWrite As Byte
         Dim a(9) As Byte
+        ' Each character of serial, lot and wafer goes to its own address, so nothing is written
+        ' unless all of them are there.
+        If txtNumSerial.Text.Length < 5 Or txtNumLot.Text.Length < 6 Or txtNumWafer.Text.Length < 4 Then
+            MessageBox.Show("Serial # needs 5 characters, Lot # 6 and Wafer # 4.")
+            Exit Sub
+        End If
         If Not (SerialPort1.IsOpen = True) Then
             SerialPort1.Open()
         End If
@@ -416,6 +427,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
             ' &H64 is a 100 ms pause after each of the two leading commands.
             Thread.Sleep(&H64)
@@ -428,8 +440,7 @@ Partial Public Class frmMain
             a(1) = &H57
             a(2) = &H31
             a(3) = cnt
-            ' txtNumSerial must hold at least 5 characters. For a shorter text Mid returns "" and
-            ' Asc throws ArgumentException.
+            ' txtNumSerial holds at least 5 characters, as checked above.
             a(4) = CByte(Asc(Mid(txtNumSerial.Text, cnt + 1, 1)))
             a(5) = &H0
             a(6) = &H49
@@ -442,6 +453,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
         Next
 
@@ -464,6 +476,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
         Next
 
@@ -486,6 +499,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
         Next
 
@@ -509,6 +523,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
         Next
 
@@ -531,6 +546,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
         Next
 
@@ -552,6 +568,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
         Next
 
@@ -578,6 +595,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
             a(0) = &H43
             a(1) = &H57
@@ -596,6 +614,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
             byteToWrite += 1
         Next
@@ -619,6 +638,7 @@ Partial Public Class frmMain
         _100msCounter = 0
         Do Until RxString.Contains("0A 0D")
             Application.DoEvents()
+            If _100msCounter > 12 Then Exit Sub
         Loop
 
         'Write DAY Address
@@ -638,6 +658,7 @@ Partial Public Class frmMain
         _100msCounter = 0
         Do Until RxString.Contains("0A 0D")
             Application.DoEvents()
+            If _100msCounter > 12 Then Exit Sub
         Loop
 
         'Write header YEAR Address example: 2004
@@ -659,6 +680,7 @@ Partial Public Class frmMain
         _100msCounter = 0
         Do Until RxString.Contains("0A 0D")
             Application.DoEvents()
+            If _100msCounter > 12 Then Exit Sub
         Loop
 
         'Write numerical Year reserved address for Year
@@ -678,6 +700,7 @@ Partial Public Class frmMain
         _100msCounter = 0
         Do Until RxString.Contains("0A 0D")
             Application.DoEvents()
+            If _100msCounter > 12 Then Exit Sub
         Loop
 
         'Clear slope and intercept for other M-TFT setups
@@ -698,6 +721,7 @@ Partial Public Class frmMain
             _100msCounter = 0
             Do Until RxString.Contains("0A 0D")
                 Application.DoEvents()
+                If _100msCounter > 12 Then Exit Sub
             Loop
         Next
     End Sub

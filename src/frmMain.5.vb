@@ -18,14 +18,14 @@ Partial Public Class frmMain
         If SerialTransmissionFlag = True Then Return ""
         If RegAddr > 255 Or RegAddr < 0 Then Return ""
 
-        ' The flag is set before the port is touched because DoEvents below can run other click
-        ' handlers, which then see the flag and back out.
-        SerialTransmissionFlag = True
-
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
 
         End If
+        ' The flag is set once the port is open, so a failed Open leaves it clear, and before the
+        ' write because DoEvents below can run other click handlers, which then see the flag and
+        ' back out.
+        SerialTransmissionFlag = True
         ExpectedByteCount = 7
 
         ' Ten bytes are allocated but only nine are sent: 'C', a command letter, a sub-code, the
@@ -51,11 +51,11 @@ Partial Public Class frmMain
 
         ' RxString holds the received bytes as two-digit hex text separated by spaces, and it
         ' fills while DoEvents pumps messages. The reply is complete once the "0A 0D" text
-        ' appears. This loop gives up when _100msCounter passes 12 and parses whatever has
-        ' arrived.
+        ' appears. This loop gives up when _100msCounter passes 12 and returns the result of
+        ' CheckSerialResponseTime in place of register data.
         While RxString.Contains("0A 0D") = False
             System.Windows.Forms.Application.DoEvents()
-            If _100msCounter > 12 Then Exit While
+            If _100msCounter > 12 Then Return CheckSerialResponseTime()
         End While
 
         Dim move(1) As Char
@@ -80,12 +80,12 @@ Partial Public Class frmMain
         If SerialTransmissionFlag = True Then Return ""
         If RegAddr > 255 Or RegAddr < 0 Then Return ""
         DisableBtns()
-        SerialTransmissionFlag = True
 
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
 
         End If
+        SerialTransmissionFlag = True
         ExpectedByteCount = 7
 
         Dim tx(9) As Byte
@@ -99,11 +99,11 @@ Partial Public Class frmMain
         tx(6) = Asc("S")
         tx(7) = &HA
         tx(8) = &HD
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
 
         _100msCounter = 0
 
@@ -136,13 +136,13 @@ Partial Public Class frmMain
         If SerialTransmissionFlag = True Then Return ""
         If RegAddr > 255 Or RegAddr < 0 Then Return ""
         DisableBtns()
-        SerialTransmissionFlag = True
 
         ExpectedByteCount = 7
         Dim tx(9) As Byte
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
 
         tx(0) = Asc("C")
         tx(1) = Asc("G")
@@ -161,9 +161,9 @@ Partial Public Class frmMain
 
         _100msCounter = 0
 
-        ' This loop has no counter limit and ends only when the terminator text arrives.
         While RxString.Contains("0A 0D") = False
             System.Windows.Forms.Application.DoEvents()
+            If _100msCounter > 12 Then Return CheckSerialResponseTime()
         End While
 
         Dim move(1) As Char
@@ -192,17 +192,17 @@ Partial Public Class frmMain
         If SerialTransmissionFlag = True Then Return ""
         If RegAddr > 255 Or RegAddr < 0 Then Return ""
 
-        SerialTransmissionFlag = True
 
         ExpectedByteCount = 7
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
         Dim tx(9) As Byte
 
         tx(0) = Asc("C")
         tx(1) = Asc("N")
-        tx(2) = "0"
+        tx(2) = Asc("0")
         tx(3) = RegAddr
         tx(4) = color
         tx(5) = 0
@@ -219,9 +219,7 @@ Partial Public Class frmMain
 
         While RxString.Contains("0A 0D") = False
             System.Windows.Forms.Application.DoEvents()
-            ' A timeout here does not leave the loop. CheckSerialResponseTime is called on every
-            ' pass once _100msCounter passes 2.
-            If _100msCounter > 2 Then CheckSerialResponseTime()
+            If _100msCounter > 2 Then Return CheckSerialResponseTime()
 
         End While
 
@@ -249,12 +247,12 @@ Partial Public Class frmMain
         Dim btn1 As Button
         If SerialTransmissionFlag = True Then Exit Sub
         DisableBtns()
-        SerialTransmissionFlag = True
 
         ExpectedByteCount = 7
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
         Dim tx(9) As Byte
 
 
@@ -278,6 +276,7 @@ Partial Public Class frmMain
         While RxString.Contains("0A 0D") = False
             System.Windows.Forms.Application.DoEvents()
             If _100msCounter > 2 Then
+                EnableBtns()
                 SerialTransmissionFlag = False
                 Exit Sub
             End If
@@ -307,11 +306,11 @@ Partial Public Class frmMain
 
         If SerialTransmissionFlag = True Then Exit Sub
         DisableBtns()
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
 
 
         Dim tx(9) As Byte
@@ -347,6 +346,7 @@ Partial Public Class frmMain
         While RxString.Contains("0A 0D") = False
             System.Windows.Forms.Application.DoEvents()
             If _100msCounter > 2 Then
+                EnableBtns()
                 SerialTransmissionFlag = False
                 Exit Sub
             End If
@@ -370,12 +370,12 @@ Partial Public Class frmMain
 
 
         If SerialTransmissionFlag = True Then Return ""
-        SerialTransmissionFlag = True
 
         ExpectedByteCount = 7
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
         Dim tx(9) As Byte
 
         tx(0) = Asc("C")
@@ -428,6 +428,7 @@ Partial Public Class frmMain
         Dim tx(1) As Byte
 
         tx(0) = Asc("e")
+        RxString = ""
         SerialPort1.Write(tx, 0, 1)
         Thread.Sleep(1)
 
@@ -443,7 +444,6 @@ Partial Public Class frmMain
         SerialPort1.Write(tx, 0, 1)
         Application.DoEvents()
 
-        RxString = ""
 
         _100msCounter = 0
 
@@ -471,12 +471,12 @@ Partial Public Class frmMain
         Dim btn1 As Button
 
         If SerialTransmissionFlag = True Then Return 0
-        SerialTransmissionFlag = True
 
         ExpectedByteCount = 7
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
         Dim tx(9) As Byte
 
         tx(0) = Asc("C")
@@ -532,6 +532,7 @@ Partial Public Class frmMain
         Dim tx(1) As Byte
 
         tx(0) = Asc("e")
+        RxString = ""
         SerialPort1.Write(tx, 0, 1)
         Thread.Sleep(1)
 
@@ -549,7 +550,6 @@ Partial Public Class frmMain
 
         Application.DoEvents()
 
-        RxString = ""
 
 
         _100msCounter = 0
@@ -577,12 +577,12 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function ResetPtr()
         If SerialTransmissionFlag = True Then Return ""
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
 
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
 
         Dim tx(9) As Byte
 
@@ -630,11 +630,11 @@ Partial Public Class frmMain
         If data > 255 Or data < 0 Then Return ""
         If RegAddr > 255 Or RegAddr < 0 Then Return ""
 
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
 
         Dim tx(9) As Byte
         tx(0) = Asc("C")
@@ -687,11 +687,11 @@ Partial Public Class frmMain
         If data > 255 Or data < 0 Then Return ""
         If RegAddr > 255 Or RegAddr < 0 Then Return ""
         DisableBtns()
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
 
         Dim tx(9) As Byte
 
@@ -705,11 +705,11 @@ Partial Public Class frmMain
         tx(7) = &HA
         tx(8) = &HD
 
+        RxString = ""
         SerialPort1.Write(tx, 0, 9)
         Application.DoEvents()
 
 
-        RxString = ""
         _100msCounter = 0
 
         While RxString.Contains("0A 0D") = False
@@ -738,11 +738,11 @@ Partial Public Class frmMain
         If data > 255 Or data < 0 Then Return ""
         If RegAddr > 255 Or RegAddr < 0 Then Return ""
 
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
         Dim tx(9) As Byte
 
         tx(0) = Asc("C")
@@ -795,11 +795,11 @@ Partial Public Class frmMain
         If data2 > 255 Then Return ""
         If RegAddr > 255 Or RegAddr < 0 Then Return ""
 
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
         Dim tx(9) As Byte
 
 
@@ -845,12 +845,12 @@ Partial Public Class frmMain
 
         If SerialTransmissionFlag = True Then Return ""
 
-        SerialTransmissionFlag = True
         ExpectedByteCount = 3
         txtFWversion.Text = ""
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
 
         ' Both port buffers are emptied first, so bytes left from an earlier exchange cannot be
         ' taken for the version reply.
@@ -915,11 +915,11 @@ Partial Public Class frmMain
         Dim tx(1) As Byte
         tx(0) = Asc("R")
 
+        RxString = ""
         SerialPort1.Write(tx, 0, 1)
         Application.DoEvents()
 
 
-        RxString = ""
 
         _100msCounter = 0
 
@@ -968,7 +968,6 @@ Partial Public Class frmMain
         ' Nothing is sent until a product has been chosen.
         If IsProductSelected() = 0 Then Exit Sub
 
-        SerialTransmissionFlag = True
         DisableBtns()
 
 
@@ -976,6 +975,7 @@ Partial Public Class frmMain
         If SerialPort1.IsOpen = False Then
             SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
         Dim tx(9) As Byte
 
 
@@ -999,7 +999,11 @@ Partial Public Class frmMain
         While RxString.Contains("0A 0D") = False
             System.Windows.Forms.Application.DoEvents()
             ' The LUT update has the longest wait here, a limit of 160.
-            If _100msCounter > 160 Then Exit Sub
+            If _100msCounter > 160 Then
+                EnableBtns()
+                SerialTransmissionFlag = False
+                Exit Sub
+            End If
 
         End While
 

@@ -93,7 +93,6 @@ Partial Public Class frmMain
         If SerialTransmissionFlag = True Then Exit Function
         If RegAddr > 255 Or RegAddr < 0 Then Exit Function
 
-        SerialTransmissionFlag = True
         'Building the transmit data string
 
         ExpectedByteCount = 7
@@ -101,14 +100,14 @@ Partial Public Class frmMain
         If Me.SerialPort1.IsOpen = False Then
             Me.SerialPort1.Open()
         End If
+        SerialTransmissionFlag = True
 
-        ' The frame is nine bytes: "C", 0x56, 0, address, color, two zero bytes, LF and CR. buf
+        ' The frame is nine bytes: "C", 0x56, "0", address, color, two zero bytes, LF and CR. buf
         ' has ten slots but only nine are sent.
         ReDim buf(9)
         buf(0) = &H43 'Command "C"
         buf(1) = &H56
-        ' The string "0" converts to the byte value 0, not to the character code of "0".
-        buf(2) = "0"
+        buf(2) = Asc("0")
         buf(3) = RegAddr
         buf(4) = color
         buf(5) = &H0
@@ -122,12 +121,12 @@ Partial Public Class frmMain
 
         _100msCounter = 0
         ' The loop waits until the received text contains the LF CR pair written as "0A 0D". Once
-        ' more than two timer ticks (over 200 ms) have passed, each pass also calls
+        ' more than two timer ticks (over 200 ms) have passed, it returns the result of
         ' CheckSerialResponseTime.
         While RxString.Contains("0A 0D") = False
             Application.DoEvents()
             If _100msCounter > 2 Then
-                CheckSerialResponseTime()
+                Return CheckSerialResponseTime()
             End If
         End While
         'Wait for the response "Hex 43 56 09 14 XXYY"
@@ -448,7 +447,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub radioSerialModeSPI_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        DeviceSerialMode = "I"
+        DeviceSerialMode = "S"
 
     End Sub
 
@@ -510,8 +509,6 @@ Partial Public Class frmMain
 
         'Write display defaults file to disk
         fileContents = ""
-
-        fileContents = Me.txtSoftMesg.Text
 
         ' Each register box becomes one CRLF-terminated line, the layout btnOpenDefaultsFile_Click
         ' reads back.
@@ -604,7 +601,7 @@ Partial Public Class frmMain
             q = False
 
 
-            For J = 0 To 64
+            For J = 0 To 63
                 If (mem(I + J) <> 255) Then
                     q = True
 
@@ -622,16 +619,22 @@ Partial Public Class frmMain
                     System.Threading.Thread.Sleep(160)
                     ss = Nothing
                     setAddress(I)
-                    For J = 0 To 64
+                    For J = 0 To 63
                         buf(0) = mem(I + J)
                         SerialPort1.Write(buf, 0, 1)
                     Next
                     Application.DoEvents()
                     System.Threading.Thread.Sleep(30)
-                    ' This blocks until the bootloader sends any reply. A reply beginning with "N"
-                    ' is logged as a failed write.
+                    ' This waits until the bootloader sends any reply. A reply beginning with "N"
+                    ' is logged as a failed write, and so is no reply within 2 seconds, which ends
+                    ' the programming.
+                    _100msCounter = 0
                     While ss = ""
                         Application.DoEvents()
+                        If _100msCounter > 20 Then
+                            Msgs.Text = Msgs.Text & "Write Failed" & vbCrLf
+                            Exit Sub
+                        End If
                         ss = SerialPort1.ReadExisting
                         If (InStr(ss, "K") <> 1) AndAlso (InStr(ss, "N") = 1) Then
                             Msgs.Text = Msgs.Text & "Write Failed" & vbCrLf
@@ -660,12 +663,12 @@ Partial Public Class frmMain
             MsgBox("Select a Comm Port First.")
             Exit Sub
         End If
-        Me.OpenFileDialog1.ShowDialog()
         With OpenFileDialog1
             .Title = "Hex file to load"
             .DefaultExt = ".hex"
             .Filter = "Hex (*.hex)|*.hex|All Files (*.*)|*.*"
         End With
+        If Me.OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
         If Len(OpenFileDialog1.FileName) = 0 Then
             Exit Sub
         End If
@@ -811,9 +814,9 @@ Partial Public Class frmMain
                     'Extend address
                 Case 4
                     If length <> 2 Then GoTo L3
-                    ' The address is built as the second data byte followed by the first. Data
-                    ' "0001" gives "&h0100", which is 256.
-                    Region = Val("&h" & Mid(s, 3, 2) & Mid(s, 1, 2))
+                    ' The two data bytes are the upper 16 bits of the address. Data "0001" gives
+                    ' 1 * 65536.
+                    Region = Val("&h" & Mid(s, 1, 4)) * 65536
             End Select
         End While
         FileClose(fn) 'close the file
@@ -822,7 +825,8 @@ Partial Public Class frmMain
 
 L1:     MsgBox("Error opening '" & name & "' for input")
         Exit Sub
-L3:     MsgBox("Error loading hex file")
+L3:     FileClose(fn)
+        MsgBox("Error loading hex file")
     End Sub
     Private Sub CalibrateBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CalibrateBtn.Click
         Dim i As Integer
@@ -830,6 +834,12 @@ L3:     MsgBox("Error loading hex file")
         Dim iTempVal_Offset As Double
         Dim iTemp As Integer
         Dim orig_reg02 As String
+
+        ' The offset is worked out from this temperature, so nothing starts without one.
+        If Not IsNumeric(txtCalibrationTemperature.Text) Then
+            MessageBox.Show("Enter the calibration temperature.")
+            Exit Sub
+        End If
 
         'Disable Buttons
         DisableBtns()
@@ -868,7 +878,7 @@ L3:     MsgBox("Error loading hex file")
         'Get current temperature
         Me.txtSoftMesg.Text = Me.txtSoftMesg.Text & "Reading Temperature Register." & vbCrLf
 
-        ReadRegister(25)
+        Me.txtBoxArray(25).Text = ReadRegister(25)
         iTemp = Hex2Dec(Me.txtBoxArray(25).Text)
 
         iTempVal_Offset = 1.82 * CInt(txtCalibrationTemperature.Text) + 109 - Hex2Dec(txtBoxArray(25).Text)

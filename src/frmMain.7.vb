@@ -13,9 +13,9 @@ Partial Public Class frmMain
         Dim HighStr(1) As Char
         Dim LowStr(1) As Char
 
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If Not SerialPort1.IsOpen Then SerialPort1.Open()
+        SerialTransmissionFlag = True
         SerialPort1.DiscardOutBuffer()
         ' Stale bytes are dropped first so the reply scanned below belongs to this request.
         SerialPort1.DiscardInBuffer()
@@ -43,6 +43,10 @@ Partial Public Class frmMain
         ' form processing messages while this loop waits.
         While Not RxString.Contains("0A 0D")
             Application.DoEvents()
+            If _100msCounter > 12 Then
+                SerialTransmissionFlag = False
+                Exit Sub
+            End If
         End While
 
         ' Each reply byte takes three characters ("XX "), so offsets 6 and 9 select the third and
@@ -87,13 +91,18 @@ Partial Public Class frmMain
         ' The click is ignored while another exchange holds the flag, so requests do not overlap.
         If SerialTransmissionFlag Then Exit Sub
         DisableBtns()
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If Not SerialPort1.IsOpen Then SerialPort1.Open()
+        SerialTransmissionFlag = True
 
         ' The text is scaled by 100 and must land in 0 to 255 to fit the byte at index 4. "1.5"
-        ' gives 150, while "3" gives 300 and the assignment throws.
+        ' gives 150, while "3" gives 300, which is not sent.
         DigitalVideoInputPowerDown = CInt(Val(txtSystemGamma.Text) * 100)
+        If DigitalVideoInputPowerDown < 0 Or DigitalVideoInputPowerDown > 255 Then
+            EnableBtns()
+            SerialTransmissionFlag = False
+            Exit Sub
+        End If
         Dim DataPacket(9) As Byte
 
         DataPacket(0) = AscW("C")
@@ -106,16 +115,17 @@ Partial Public Class frmMain
         DataPacket(6) = 0
         DataPacket(7) = AscW(vbLf)
         DataPacket(8) = AscW(vbCr)
+        RxString = ""
         SerialPort1.Write(DataPacket, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
         While Not RxString.Contains("0A 0D")
             Application.DoEvents()
             ' The wait gives up once the counter passes 2, and the counter is reset to 0 just
             ' before the loop.
             If _100msCounter > 2 Then
+                EnableBtns()
                 SerialTransmissionFlag = False
                 Exit Sub
             End If
@@ -136,11 +146,16 @@ Partial Public Class frmMain
         If SerialTransmissionFlag Then Exit Sub
         DisableBtns()
 
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If Not SerialPort1.IsOpen Then SerialPort1.Open()
+        SerialTransmissionFlag = True
 
         DigitalVideoInputPowerDown = CInt(Val(txtSystemGamma.Text) * 100)
+        If DigitalVideoInputPowerDown < 0 Or DigitalVideoInputPowerDown > 255 Then
+            EnableBtns()
+            SerialTransmissionFlag = False
+            Exit Sub
+        End If
         Dim DataPacket(9) As Byte
 
         DataPacket(0) = AscW("C")
@@ -152,14 +167,15 @@ Partial Public Class frmMain
         DataPacket(6) = 0
         DataPacket(7) = AscW(vbLf)
         DataPacket(8) = AscW(vbCr)
+        RxString = ""
         SerialPort1.Write(DataPacket, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
         While Not RxString.Contains("0A 0D")
             Application.DoEvents()
             If _100msCounter > 2 Then
+                EnableBtns()
                 SerialTransmissionFlag = False
                 Exit Sub
             End If
@@ -179,11 +195,16 @@ Partial Public Class frmMain
         If SerialTransmissionFlag Then Exit Sub
         DisableBtns()
 
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If Not SerialPort1.IsOpen Then SerialPort1.Open()
+        SerialTransmissionFlag = True
 
         DigitalVideoInputPowerDown = CInt(Val(txtSystemGamma.Text) * 100)
+        If DigitalVideoInputPowerDown < 0 Or DigitalVideoInputPowerDown > 255 Then
+            EnableBtns()
+            SerialTransmissionFlag = False
+            Exit Sub
+        End If
         Dim DataPacket(9) As Byte
 
         DataPacket(0) = AscW("C")
@@ -195,14 +216,15 @@ Partial Public Class frmMain
         DataPacket(6) = 0
         DataPacket(7) = AscW(vbLf)
         DataPacket(8) = AscW(vbCr)
+        RxString = ""
         SerialPort1.Write(DataPacket, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
         While Not RxString.Contains("0A 0D")
             Application.DoEvents()
             If _100msCounter > 2 Then
+                EnableBtns()
                 SerialTransmissionFlag = False
                 Exit Sub
             End If
@@ -222,11 +244,16 @@ Partial Public Class frmMain
         If SerialTransmissionFlag Then Exit Sub
         DisableBtns()
 
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If Not SerialPort1.IsOpen Then SerialPort1.Open()
+        SerialTransmissionFlag = True
 
         DigitalVideoInputPowerDown = CInt(Val(txtSystemGamma.Text) * 100)
+        If DigitalVideoInputPowerDown < 0 Or DigitalVideoInputPowerDown > 255 Then
+            EnableBtns()
+            SerialTransmissionFlag = False
+            Exit Sub
+        End If
         Dim DataPacket(9) As Byte
 
         DataPacket(0) = AscW("C")
@@ -238,14 +265,15 @@ Partial Public Class frmMain
         DataPacket(6) = 0
         DataPacket(7) = AscW(vbLf)
         DataPacket(8) = AscW(vbCr)
+        RxString = ""
         SerialPort1.Write(DataPacket, 0, 9)
         Application.DoEvents()
 
-        RxString = ""
         _100msCounter = 0
         While Not RxString.Contains("0A 0D")
             Application.DoEvents()
             If _100msCounter > 2 Then
+                EnableBtns()
                 SerialTransmissionFlag = False
                 Exit Sub
             End If
@@ -265,13 +293,13 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub CheckBox2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox2.MouseClick
         Dim value1 As String
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         ' Nothing is sent while I2cAddress is True.
         If I2cAddress Then Exit Sub
         ' The two boxes act as a pair: checking one clears the other.
         CheckBox1.Checked = False
         If Not SerialPort1.IsOpen Then SerialPort1.Open()
+        SerialTransmissionFlag = True
         SerialPort1.DiscardOutBuffer()
         SerialPort1.DiscardInBuffer()
         Dim DataPacket(9) As Byte
@@ -292,6 +320,10 @@ Partial Public Class frmMain
         _100msCounter = 0
         While Not RxString.Contains("0A 0D")
             Application.DoEvents()
+            If _100msCounter > 12 Then
+                SerialTransmissionFlag = False
+                Exit Sub
+            End If
         End While
 
         Dim HighStr(1) As Char
@@ -302,11 +334,11 @@ Partial Public Class frmMain
 
     Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox1.MouseClick
         Dim value1 As String
-        SerialTransmissionFlag = True
         ExpectedByteCount = 7
         If I2cAddress Then Exit Sub
         CheckBox2.Checked = False
         If Not SerialPort1.IsOpen Then SerialPort1.Open()
+        SerialTransmissionFlag = True
         SerialPort1.DiscardOutBuffer()
         SerialPort1.DiscardInBuffer()
         Dim DataPacket(9) As Byte
@@ -327,6 +359,10 @@ Partial Public Class frmMain
         _100msCounter = 0
         While Not RxString.Contains("0A 0D")
             Application.DoEvents()
+            If _100msCounter > 12 Then
+                SerialTransmissionFlag = False
+                Exit Sub
+            End If
         End While
 
         Dim HighStr(1) As Char

@@ -169,7 +169,7 @@ Partial Public Class frmMain
     Dim selectedDev As String
     Dim lastcolor As Boolean
 
-    Dim DeviceSerialMode As String = "I" 'setup global I or L variable for PCA type
+    Dim DeviceSerialMode As String = "I" 'setup global I (I2C) or S (SPI) variable for PCA type
     Dim defaultFailcode As String = " "
 
 #End Region

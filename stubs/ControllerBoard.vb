@@ -36,7 +36,7 @@ Friend Class ControllerBoard
     ''' <summary>
     ''' Takes bytes as they come off the line and returns what the board sends back. An "E" outside
     ''' a frame starts the bootloader, which then takes blocks of 4 address bytes (0, high, low,
-    ''' &amp;H40) and 65 data bytes; a 'C' where a block would start is a frame again.
+    ''' &amp;H40) and 64 data bytes; a 'C' where a block would start is a frame again.
     ''' </summary>
     Public Function Receive(ByVal data As Byte()) As Byte()
         Dim reply As New List(Of Byte)
@@ -52,8 +52,8 @@ Friend Class ControllerBoard
                 InBootloader = False
                 reply.AddRange(Answer(Pending.ToArray()))
                 Pending.Clear()
-            ElseIf Pending.Count = 69 Then
-                Pending.CopyTo(4, Flash, Pending(1) * 256 + Pending(2), 65)
+            ElseIf Pending.Count = 68 Then
+                Pending.CopyTo(4, Flash, Pending(1) * 256 + Pending(2), 64)
                 reply.Add(AscW("K"))
                 Pending.Clear()
             End If

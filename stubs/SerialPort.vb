@@ -16,6 +16,8 @@ Namespace Global.System.IO.Ports
         Private Shared ReadOnly Board As New Global.DSVGA_SW.ControllerBoard()
         Private ReadOnly Received As New List(Of Byte)
         Private _isOpen As Boolean
+        ''' <summary>True while the board's cable is out: what is written reaches nothing and nothing comes back.</summary>
+        Friend Shared Unplugged As Boolean
 
         Public Event DataReceived As SerialDataReceivedEventHandler
 
@@ -54,6 +56,7 @@ Namespace Global.System.IO.Ports
             If Not _isOpen Then Throw New InvalidOperationException("The port is closed.")
             Dim request(count - 1) As Byte
             Array.Copy(buffer, offset, request, 0, count)
+            If Unplugged Then Return
             Dim reply As Byte()
             SyncLock Board
                 reply = Board.Receive(request)

@@ -43,18 +43,22 @@ Public Class Harness
             End Sub)
         t.SetApartmentState(Threading.ApartmentState.STA)
         t.Start()
-        t.Join()
+        If Not t.Join(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("frmMain hung")
         If failure IsNot Nothing Then Throw New Exception("UI thread failed", failure)
     End Sub
 
-    ''' <summary>Answers every form but frmMain: a file dialog with DialogFile, a message box with Yes or OK.</summary>
+    ''' <summary>Answers every form but frmMain: a file dialog with DialogFile (Cancel when Nothing), a message box with Yes or OK.</summary>
     Private Sub Answer(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If f Is Form OrElse Not f.Visible Then Continue For
             Dim buttons = f.Controls.OfType(Of Button)().ToDictionary(Function(b) b.Text.Replace("&", ""))
             If buttons.ContainsKey("Open") Then
-                Form.OpenFileDialog1.FileName = DialogFile
-                f.Close()
+                If DialogFile Is Nothing Then
+                    buttons("Cancel").PerformClick()
+                Else
+                    Descendants(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = DialogFile
+                    buttons("Open").PerformClick()
+                End If
                 Continue For
             End If
             Messages.Add(MessageText(f))
@@ -67,6 +71,10 @@ Public Class Harness
             End If
         Next
     End Sub
+
+    Private Shared Function Descendants(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
+    End Function
 
     Private Shared Function MessageText(f As Form) As String
         Dim texts = f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
@@ -87,6 +95,17 @@ Public Class Harness
     Private Shared Function FieldInfo(name As String) As FieldInfo
         Return GetType(frmMain).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic)
     End Function
+
+    ''' <summary>Runs body with the board's cable pulled out of the stand-in port.</summary>
+    Public Sub Unplugged(body As Action)
+        Dim cable = Form.SerialPort1.GetType().GetField("Unplugged", BindingFlags.Static Or BindingFlags.NonPublic)
+        cable.SetValue(Nothing, True)
+        Try
+            body()
+        Finally
+            cable.SetValue(Nothing, False)
+        End Try
+    End Sub
 
     ''' <summary>Clicks a button as a user would: its tab page is brought to the front first.</summary>
     Public Sub Click(button As Button)

@@ -76,6 +76,7 @@ Public Class JobTests
                     Dim boxes = h.Boxes("txtBoxArray")
                     boxes(3).Text = "AB"
                     boxes(66).Text = "5C"
+                    h.Form.txtSoftMesg.Text = "Done!!" & vbCrLf
                     h.Click(h.Form.btnWriteFile)
                     Assert.Contains(h.Messages, Function(m) m.Contains("Are you sure"))
                     Assert.True(IO.File.Exists(file))
@@ -104,6 +105,11 @@ Public Class JobTests
                     If i <> 25 Then Assert.Equal(written(i), boxes(i).Text)
                 Next
                 Assert.Empty(h.Messages)
+
+                h.Unplugged(Sub() h.Click(h.Form.btnReadRegisters))
+                Assert.Contains(h.Messages, Function(m) m.Contains("Serial communication or device Issue"))
+                Assert.True(h.Form.btnReadRegisters.Enabled)
+                Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
             End Sub)
     End Sub
 
@@ -157,6 +163,14 @@ Public Class JobTests
                 Assert.Contains("138 Day: " & Today.Day, msgs)
                 Assert.Contains("140 Year: " & Today.Year Mod 100, msgs)
                 Assert.Empty(h.Messages)
+
+                h.Form.txtNumSerial.Text = "S12"
+                h.Click(h.Form.btnEEPROMWrite)
+                Assert.Contains(h.Messages, Function(m) m.Contains("Serial # needs 5 characters"))
+                Assert.True(h.Form.btnReadEEPROM.Enabled)
+                h.Form.txtNumSerial.Text = "S1234"
+                h.Unplugged(Sub() h.Click(h.Form.btnEEPROMWrite))
+                Assert.True(h.Form.btnReadEEPROM.Enabled)
             End Sub)
     End Sub
 
@@ -179,6 +193,9 @@ Public Class JobTests
                 h.Click(h.Form.LoadDefaultGamma)
                 Assert.Equal("498", colours(0).Item1(1).Text)
                 Assert.Equal("1023", colours(2).Item1(8).Text)
+                h.Unplugged(Sub() h.Click(h.Form.btnRedGammaRead))
+                Assert.Equal(Enumerable.Repeat("FF", 9), colours(0).Item1.Select(Function(b) b.Text))
+                Assert.True(h.Form.btnRedGammaRead.Enabled)
             End Sub)
     End Sub
 
@@ -192,6 +209,9 @@ Public Class JobTests
                 h.Form.txtSystemGamma.Text = ""
                 h.Click(h.Form.btnGreenGammaRead)
                 Assert.Equal("1.8", h.Form.txtSystemGamma.Text)
+                h.Unplugged(Sub() h.Click(h.Form.btnSetSystemGamma))
+                Assert.True(h.Form.btnSetSystemGamma.Enabled)
+                Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
             End Sub)
     End Sub
 
@@ -210,6 +230,9 @@ Public Class JobTests
                 Assert.Equal("1, 160", lines(1 + 16))
                 Assert.Equal("1, 320", lines(1 + 32))
                 Assert.Equal("1, 760", lines(1 + 255))
+                h.Unplugged(Sub() h.Click(h.Form.btnUpdateLUT))
+                Assert.True(h.Form.btnUpdateLUT.Enabled)
+                Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
             End Sub)
     End Sub
 
@@ -241,6 +264,9 @@ Public Class JobTests
                 ' EEPROMWrite stores each address of 85 to 100 as its own number.
                 Dim expected = Enumerable.Range(0, 8).Select(Function(i) CStr((85 + 2 * i) * 256 + 86 + 2 * i))
                 Assert.Equal(expected, h.Texts("txtBoxVGNArray"))
+                h.Unplugged(Sub() h.Click(h.Form.btnVGNRead))
+                Assert.Equal(Enumerable.Repeat("0", 8), h.Texts("txtBoxVGNArray"))
+                Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
             End Sub)
     End Sub
 
@@ -255,6 +281,10 @@ Public Class JobTests
                 Harness.Fill(boxes, Enumerable.Repeat("", 6))
                 h.Click(h.Form.btnFPGARead)
                 Assert.Equal(written, boxes.Take(6).Select(Function(b) b.Text))
+                Harness.Fill(boxes, Enumerable.Repeat("", 6))
+                h.Unplugged(Sub() h.Click(h.Form.btnFPGARead))
+                Assert.Equal(Enumerable.Repeat("FF", 6), boxes.Take(6).Select(Function(b) b.Text))
+                Assert.True(h.Form.btnFPGARead.Enabled)
             End Sub)
     End Sub
 
@@ -277,6 +307,14 @@ Public Class JobTests
                     Assert.EndsWith(" Finished.", log.TrimEnd())
                     Assert.DoesNotContain("Write Failed", log)
                     Assert.Empty(h.Messages)
+                    Dim board = h.Form.SerialPort1.GetType().GetField("Board", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+                    Dim flash = CType(board.GetType().GetField("Flash", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(board), Byte())
+                    Assert.Equal(New Byte() {&HF, &HFF, &HAA, &HAA, &HFF}, {flash(&H10F), flash(&H110), flash(&H180), flash(&H187), flash(&H188)})
+
+                    h.DialogFile = Nothing
+                    h.Form.Msgs.Text = ""
+                    h.Click(h.Form.Program)
+                    Assert.Equal("", h.Form.Msgs.Text)
                 End Sub)
         Finally
             IO.File.Delete(hex)
@@ -287,6 +325,10 @@ Public Class JobTests
     Public Sub CalibrateThenReadShowsTheCalibrationTemperature()
         Harness.Run(
             Sub(h)
+                h.Form.txtCalibrationTemperature.Text = ""
+                h.Click(h.Form.CalibrateBtn)
+                Assert.Contains(h.Messages, Function(m) m.Contains("Enter the calibration temperature."))
+                Assert.True(h.Form.CalibrateBtn.Enabled)
                 h.Form.txtCalibrationTemperature.Text = "25"
                 h.Click(h.Form.CalibrateBtn)
                 Assert.Contains("Calibration Complete", h.Form.txtSoftMesg.Text)
@@ -304,6 +346,8 @@ Public Class JobTests
                 h.Click(h.Form.btnVGNRead)
                 h.Click(h.Form.A2DReadbtn)
                 Assert.Equal(h.Texts("txtBoxVGNArray")(7), h.Form.A2Ddata.Text)
+                h.Unplugged(Sub() h.Click(h.Form.A2DReadbtn))
+                Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
             End Sub)
     End Sub
 
@@ -328,6 +372,13 @@ Public Class JobTests
                 Harness.Raise(h.Form.CheckBox1, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                 Assert.False(h.Form.CheckBox2.Checked)
                 Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
+                h.Unplugged(
+                    Sub()
+                        Harness.Raise(h.Form.CheckBox2, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
+                        Harness.Raise(h.Form.CheckBox1, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
+                    End Sub)
             End Sub)
     End Sub
 
@@ -338,6 +389,9 @@ Public Class JobTests
                 h.Click(h.Form.CheckVideoBtn)
                 Assert.Empty(h.Messages)
                 Assert.StartsWith("43 35 ", h.Form.rtbReceived.Text)
+                h.Unplugged(Sub() h.Click(h.Form.CheckVideoBtn))
+                Assert.Contains(h.Messages, Function(m) m.Contains("NO VIDEO CONNECTED"))
+                Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
             End Sub)
     End Sub
 
@@ -350,6 +404,10 @@ Public Class JobTests
                 Assert.Contains("I: 144 = 8C", lines)
                 Assert.InRange(lines.Count(Function(l) l.StartsWith("I: ")), 1, 2)
                 Assert.Equal("Done!!", lines.Last())
+                h.Form.SerialPort1.Close()
+                h.Form.SerialPort1.PortName = "COM2"
+                Assert.ThrowsAny(Of IO.IOException)(Sub() h.Click(h.Form.TestI2Cbtn))
+                Assert.False(h.Field(Of Boolean)("SerialTransmissionFlag"))
             End Sub)
     End Sub
 End Class

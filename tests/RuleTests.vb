@@ -25,6 +25,11 @@ Public Class RuleTests
                     Assert.Equal(&HFF, h.Form.mem(&H200))
                     Assert.Empty(h.Messages)
 
+                    IO.File.WriteAllLines(hex, {":020000040001F9", ":0100000055AA", ":00000001FF"})
+                    h.Form.LoadHexFile(hex)
+                    Assert.Equal(&H55, h.Form.mem(&H10000))
+                    Assert.Equal(&HFF, h.Form.mem(&H100))
+
                     IO.File.WriteAllLines(hex, {":0401000011223344AA", "0102000055A8"})
                     h.Form.LoadHexFile(hex)
                     Assert.Equal(&H44, h.Form.mem(&H103))
