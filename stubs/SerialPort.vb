@@ -54,9 +54,9 @@ Namespace Global.System.IO.Ports
 
         Public Sub Write(ByVal buffer As Byte(), ByVal offset As Integer, ByVal count As Integer)
             If Not _isOpen Then Throw New InvalidOperationException("The port is closed.")
+            If Unplugged Then Return
             Dim request(count - 1) As Byte
             Array.Copy(buffer, offset, request, 0, count)
-            If Unplugged Then Return
             Dim reply As Byte()
             SyncLock Board
                 reply = Board.Receive(request)
