@@ -73,12 +73,11 @@ Partial Public Class frmMain
     Private Sub GTestBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GTestBtn.Click
         Dim regH As Byte
         Dim regL As Byte
-        Dim str As String
         Dim I As Integer
         ' Writes 0 through 12 to register &H21, reading back registers 34 and 35 as low and high
         ' byte after each write.
         For I = 0 To 12
-            str = WriteRegister(&H21, I)
+            WriteRegister(&H21, I)
             ' regL and regH are Byte, so a Hex2Dec result above 255 throws OverflowException.
             regL = Hex2Dec(ReadRegister(34))
             regH = Hex2Dec(ReadRegister(35))

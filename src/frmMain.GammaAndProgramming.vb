@@ -354,8 +354,6 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub btnReadBRT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadBRT.Click
-        Dim RegString_BRT1 As String
-        Dim RegString_BRT2 As String
         Dim RegValue_BRT1 As Integer
         Dim RegValue_BRT2 As Integer
 
@@ -363,9 +361,6 @@ Partial Public Class frmMain
 
         If Not IsProductSelected() Then Exit Sub
         DisableBtns()
-
-        RegString_BRT1 = ""
-        RegString_BRT2 = ""
 
         AccessingSerialPort = True
 
@@ -702,8 +697,6 @@ Partial Public Class frmMain
     Private Function btnConnect() As Boolean
         Dim I As Integer
         Dim Pos As Integer
-        Dim b1(1) As Byte
-        Dim b2(1) As Byte
         Dim ss As String = ""
         Dim GotA As Boolean = False
         Dim pompa As Single
@@ -763,7 +756,6 @@ Partial Public Class frmMain
         Dim fn As Integer
         Dim s As String
         Dim rectype As Integer
-        Dim oldold As String
 
         ' Every address starts as 0xFF, so bytes the file does not set are skipped by
         ' writeProgram. mem must already hold at least 32767 entries.
@@ -781,7 +773,6 @@ Partial Public Class frmMain
             s = LineInput(fn)
 
             'pick apart the ":llaaaatt: from intel hex format
-            oldold = s
             ' Each record is ":llaaaatt" followed by data: length, 16-bit address and type, all as
             ' hex text. A line that does not start with ":" ends the load with an error.
             If LSet(s, 1) = ":" Then
@@ -832,7 +823,6 @@ L3:     FileClose(fn)
         Dim i As Integer
         Dim sTempVal_Offset As String
         Dim iTempVal_Offset As Double
-        Dim iTemp As Integer
         Dim orig_reg02 As String
 
         ' The offset is worked out from this temperature, so nothing starts without one.
@@ -879,7 +869,6 @@ L3:     FileClose(fn)
         Me.txtSoftMesg.Text = Me.txtSoftMesg.Text & "Reading Temperature Register." & vbCrLf
 
         Me.txtBoxArray(25).Text = ReadRegister(25)
-        iTemp = Hex2Dec(Me.txtBoxArray(25).Text)
 
         iTempVal_Offset = 1.82 * CInt(txtCalibrationTemperature.Text) + 109 - Hex2Dec(txtBoxArray(25).Text)
 

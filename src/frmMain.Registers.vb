@@ -8,10 +8,6 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function ReadRegister(ByVal RegAddr As Integer) As String
 
-        Dim Ln As Integer
-        Dim txt As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
         ' SerialTransmissionFlag is the single busy lock for the port. A call made while another
         ' command is waiting for its reply returns "" and sends nothing.
@@ -72,10 +68,6 @@ Partial Public Class frmMain
     End Function
     Private Function ReadRegisterXGA(ByVal RegAddr As Integer) As String
 
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
         If SerialTransmissionFlag = True Then Return ""
         If RegAddr > 255 Or RegAddr < 0 Then Return ""
@@ -127,10 +119,6 @@ Partial Public Class frmMain
     End Function
     Private Function ReadFPGARegister(ByVal RegAddr As Integer) As String
 
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
 
         If SerialTransmissionFlag = True Then Return ""
@@ -183,10 +171,6 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function ReadGammaRegister(ByVal RegAddr As Integer, ByVal color As Integer) As String
 
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
 
         If SerialTransmissionFlag = True Then Return ""
@@ -228,8 +212,6 @@ Partial Public Class frmMain
         move = RxString.ToCharArray(6, 2)
         ' Offset 9 is the fourth reply byte, three characters after offset 6.
         move2 = RxString.ToCharArray(9, 2)
-        Dim tempByte1 As Byte
-        Dim tempByte2 As Byte
 
         Dim someString As String = New String(move)
         Dim some2String As String = New String(move2)
@@ -241,10 +223,6 @@ Partial Public Class frmMain
 
     End Function
     Private Sub ReadSystemGamma()
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
         If SerialTransmissionFlag = True Then Exit Sub
         DisableBtns()
 
@@ -298,10 +276,6 @@ Partial Public Class frmMain
     End Sub
     Private Sub WriteSystemGamma()
 
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
 
         If SerialTransmissionFlag = True Then Exit Sub
@@ -363,10 +337,6 @@ Partial Public Class frmMain
     End Sub
     Private Function ReadOLEDEEPROM(ByVal RegAddr As Integer) As String
 
-        Dim Ln As Integer
-        Dim text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
 
         If SerialTransmissionFlag = True Then Return ""
@@ -409,10 +379,6 @@ Partial Public Class frmMain
     End Function
     Private Function ReadOLEDEEPROMSXGA(ByVal RegAddr As Integer) As String
 
-        Dim Ln As Integer
-        Dim text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
 
         If SerialTransmissionFlag = True Then Return ""
@@ -465,10 +431,6 @@ Partial Public Class frmMain
 
     End Function
     Private Function ReadOLEDSerial(ByVal RegAddr As Integer) As Byte
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
         If SerialTransmissionFlag = True Then Return 0
 
@@ -518,10 +480,6 @@ Partial Public Class frmMain
 
     End Function
     Private Function ReadOLEDSerialSXGA(ByVal RegAddr As Integer) As Byte
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
         If SerialTransmissionFlag = True Then Return 0
         If RegAddr > 255 Or RegAddr < 0 Then Return 0
@@ -617,10 +575,6 @@ Partial Public Class frmMain
 
     End Function
     Private Function WriteRegister(ByVal RegAddr As Integer, ByVal data As Integer) As String
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
         If SerialTransmissionFlag = True Then Return ""
 
@@ -676,10 +630,6 @@ Partial Public Class frmMain
     End Function
     Private Function WriteRegisterXGA(ByVal RegAddr As Integer, ByVal data As Integer) As String
 
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
         If SerialTransmissionFlag = True Then Return ""
 
@@ -726,10 +676,6 @@ Partial Public Class frmMain
 
     End Function
     Private Function WriteFPGARegister(ByVal RegAddr As Integer, ByVal data As Integer) As String
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
 
         If SerialTransmissionFlag = True Then Return ""
@@ -781,10 +727,6 @@ Partial Public Class frmMain
 
     End Function
     Private Function WriteGammaRegister(ByVal RegAddr As Integer, ByVal data1 As Integer, ByVal data2 As Integer, ByVal color As Integer) As String
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
         If SerialTransmissionFlag = True Then Return ""
 
@@ -839,9 +781,6 @@ Partial Public Class frmMain
     End Function
     Private Function ReadFWVersion() As String
         Dim txt As String
-        Dim tmp(1) As String
-        Dim btn1 As Button
-        Dim btnNum As Integer
 
         If SerialTransmissionFlag = True Then Return ""
 
@@ -902,10 +841,6 @@ Partial Public Class frmMain
 
     End Function
     Private Sub ReadRegisterSVGA()
-        Dim Ln As Integer
-        Dim Text As String = ""
-        Dim btnNum As Integer
-        Dim btn1 As Button
 
         If SerialTransmissionFlag = True Then Exit Sub
         SerialTransmissionFlag = True
@@ -938,7 +873,6 @@ Partial Public Class frmMain
         End While
 
         Dim move(1) As Char
-        Dim value As Integer
         Dim txt As String
         Dim char_pos As Integer
 
@@ -1018,7 +952,6 @@ Partial Public Class frmMain
     End Sub
     Private Sub btnSendCommand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim char_array(8) As Char, someString As String
-        Dim i As Integer
         If SerialTransmissionFlag = True Then Exit Sub
         SerialTransmissionFlag = True
         char_array(0) = "C"
@@ -1037,8 +970,6 @@ Partial Public Class frmMain
         SerialTransmissionFlag = False
     End Sub
     Private Sub setProdDSVGA()
-        Dim i As Integer, numWafer As Integer
-        Dim tmpInput As String
 
         DUT = "DSVGA"
         SetupProduct()
