@@ -81,7 +81,7 @@ Partial Public Class frmMain
             ' regL and regH are Byte, so a Hex2Dec result above 255 throws OverflowException.
             regL = Hex2Dec(ReadRegister(34))
             regH = Hex2Dec(ReadRegister(35))
-            txtSoftMesg.Text = txtSoftMesg.Text & CStr("H= ") & CStr(regH) & CStr("L= ") & CStr(regL) & CStr(":::::: ") & CStr(regH * 256 + regL) & vbCrLf
+            txtSoftMesg.Text = txtSoftMesg.Text & "H= " & regH & "L= " & regL & ":::::: " & (regH * 256 + regL) & vbCrLf
         Next
     End Sub
 
@@ -130,10 +130,6 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim HighStr(1) As Char
-        HighStr = RxString.ToCharArray(6, 2)
-        Dim value1 As String = New String(HighStr)
-
         EnableBtns()
         SerialTransmissionFlag = False
 
@@ -180,10 +176,6 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim HighStr(1) As Char
-        HighStr = RxString.ToCharArray(6, 2)
-        Dim value1 As String = New String(HighStr)
-
         EnableBtns()
         SerialTransmissionFlag = False
     End Sub
@@ -228,10 +220,6 @@ Partial Public Class frmMain
                 Exit Sub
             End If
         End While
-
-        Dim HighStr(1) As Char
-        HighStr = RxString.ToCharArray(6, 2)
-        Dim value1 As String = New String(HighStr)
 
         EnableBtns()
         SerialTransmissionFlag = False
@@ -278,10 +266,6 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim HighStr(1) As Char
-        HighStr = RxString.ToCharArray(6, 2)
-        Dim value1 As String = New String(HighStr)
-
         EnableBtns()
         SerialTransmissionFlag = False
     End Sub
@@ -291,7 +275,6 @@ Partial Public Class frmMain
     ''' fire its handler and send a second command.
     ''' </summary>
     Private Sub CheckBox2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox2.MouseClick
-        Dim value1 As String
         ExpectedByteCount = 7
         ' Nothing is sent while I2cAddress is True.
         If I2cAddress Then Exit Sub
@@ -325,14 +308,10 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim HighStr(1) As Char
-        HighStr = RxString.ToCharArray(6, 2)
-        value1 = New String(HighStr)
         SerialTransmissionFlag = False
     End Sub
 
     Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox1.MouseClick
-        Dim value1 As String
         ExpectedByteCount = 7
         If I2cAddress Then Exit Sub
         CheckBox2.Checked = False
@@ -364,9 +343,6 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim HighStr(1) As Char
-        HighStr = RxString.ToCharArray(6, 2)
-        value1 = New String(HighStr)
         SerialTransmissionFlag = False
     End Sub
 

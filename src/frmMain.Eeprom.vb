@@ -58,10 +58,8 @@ Partial Public Class frmMain
 
 
     Private Function ReadVGNRegister(ByVal RegAddr As Integer) As String
-        Dim LowByte() As Char
-        Dim HighByte() As Char
-        Dim LowByteStr As String
         Dim HighByteStr As String
+        Dim LowByteStr As String
         Dim CombinedBytesStr As String
         If SerialTransmissionFlag = True Then
             Return ""
@@ -99,18 +97,13 @@ Partial Public Class frmMain
                 If _100msCounter > 12 Then Return CheckSerialResponseTime()
             Loop
 
-            ReDim LowByte(1)
-            ReDim HighByte(1)
-
             ' Each byte takes three characters in RxString, so index 6 holds the third reply byte
             ' and index 9 the fourth.
-            LowByte = RxString.ToCharArray(6, 2)
-            HighByte = RxString.ToCharArray(9, 2)
-            LowByteStr = New String(LowByte)
-            HighByteStr = New String(HighByte)
+            HighByteStr = RxString.Substring(6, 2)
+            LowByteStr = RxString.Substring(9, 2)
             ' The third reply byte is weighted by 256 and the fourth is added. For bytes 0x12 and
             ' 0x34 the result is 18 * 256 + 52 = 4660.
-            CombinedBytesStr = CStr(Hex2Dec(HighByteStr) + ((Hex2Dec(LowByteStr)) * 256))
+            CombinedBytesStr = CStr(Hex2Dec(LowByteStr) + (Hex2Dec(HighByteStr) * 256))
 
             SerialTransmissionFlag = False
             Return CombinedBytesStr
@@ -219,7 +212,7 @@ Partial Public Class frmMain
             If byteToConvert = 0 Then
                 ' The result is discarded. Address 0 is read twice and only the second read is
                 ' kept.
-                Chr(ReadOLEDSerial(byteToConvert))
+                ReadOLEDSerial(byteToConvert)
             End If
 
             'EEPROM ADDRESSES = 0d to 4d

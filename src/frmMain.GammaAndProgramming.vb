@@ -79,8 +79,6 @@ Partial Public Class frmMain
 
     Private Function ReadFullGammaRegister(ByVal RegAddr As Integer, ByVal color As Integer) As String
         Dim buf() As Byte
-        Dim high As Char()
-        Dim low As Char()
 
         Dim rcvLowByte As String
         Dim rcvHighByte As String
@@ -130,13 +128,8 @@ Partial Public Class frmMain
             End If
         End While
         'Wait for the response "Hex 43 56 09 14 XXYY"
-        ReDim high(1)
-        ReDim low(1)
-        high = RxString.ToCharArray(6, 2)
-        low = RxString.ToCharArray(9, 2)
-
-        rcvLowByte = New String(low)
-        rcvHighByte = New String(high)
+        rcvLowByte = RxString.Substring(9, 2)
+        rcvHighByte = RxString.Substring(6, 2)
         ' The reply holds the value as two hex text pairs, the high byte at offset 6 and the low
         ' byte at offset 9. For example, high "01" and low "2C" give 1 * 256 + 44 = 300, which is
         ' returned as decimal text.
@@ -295,7 +288,7 @@ Partial Public Class frmMain
 
     Private Sub btnSetSystemGamma_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetSystemGamma.Click
         WriteSystemGamma()
-        Me.btnUpdateLUT_Click(0, Nothing)
+        Me.btnUpdateLUT_Click(Nothing, Nothing)
     End Sub
 
     Private Sub scrlBRT2_Scroll(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles scrlBRT2.Scroll

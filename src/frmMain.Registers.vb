@@ -54,15 +54,9 @@ Partial Public Class frmMain
             If _100msCounter > 12 Then Return CheckSerialResponseTime()
         End While
 
-        Dim move(1) As Char
-
         ' Each received byte takes three characters, so characters 6 and 7 are the third reply
         ' byte.
-        move = RxString.ToCharArray(6, 2)
-
-        Dim someString As String = New String(move)
-
-        ReadRegister = someString
+        ReadRegister = RxString.Substring(6, 2)
         SerialTransmissionFlag = False
 
     End Function
@@ -108,12 +102,8 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim move(1) As Char
-        move = RxString.ToCharArray(6, 2)
-
-        Dim someString As String = New String(move)
         EnableBtns()
-        ReadRegisterXGA = someString
+        ReadRegisterXGA = RxString.Substring(6, 2)
         SerialTransmissionFlag = False
 
     End Function
@@ -154,13 +144,8 @@ Partial Public Class frmMain
             If _100msCounter > 12 Then Return CheckSerialResponseTime()
         End While
 
-        Dim move(1) As Char
-
-        move = RxString.ToCharArray(6, 2)
-
-        Dim someString As String = New String(move)
         EnableBtns()
-        ReadFPGARegister = someString
+        ReadFPGARegister = RxString.Substring(6, 2)
         SerialTransmissionFlag = False
         ResetPtr()
 
@@ -207,17 +192,10 @@ Partial Public Class frmMain
 
         End While
 
-        Dim move(1) As Char
-        Dim move2(1) As Char
-        move = RxString.ToCharArray(6, 2)
         ' Offset 9 is the fourth reply byte, three characters after offset 6.
-        move2 = RxString.ToCharArray(9, 2)
-
-        Dim someString As String = New String(move)
-        Dim some2String As String = New String(move2)
         ' The third reply byte is the low byte and the fourth is the high byte. If they convert to
         ' 52 and 18, the result is 52 + 18 * 256 = 4660.
-        ReadGammaRegister = Hex2Dec(someString) + Hex2Dec(some2String) * 256
+        ReadGammaRegister = Hex2Dec(RxString.Substring(6, 2)) + Hex2Dec(RxString.Substring(9, 2)) * 256
         SerialTransmissionFlag = False
         ResetPtr()
 
@@ -260,11 +238,8 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim move(1) As Char
-        move = RxString.ToCharArray(6, 2)
-        Dim someString As String = New String(move)
         ' The device holds system gamma in hundredths, so a read of 220 shows as 2.2.
-        txtSystemGamma.Text = Hex2Dec(someString) / 100
+        txtSystemGamma.Text = Hex2Dec(RxString.Substring(6, 2)) / 100
 
         SerialTransmissionFlag = False
         ResetPtr()
@@ -326,10 +301,6 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim move(1) As Char
-        move = RxString.ToCharArray(6, 2)
-
-        Dim someString As String = New String(move)
         EnableBtns()
         SerialTransmissionFlag = False
         ResetPtr()
@@ -368,10 +339,7 @@ Partial Public Class frmMain
             If _100msCounter > 2 Then Return CheckSerialResponseTime()
         End While
 
-        Dim move(1) As Char
-        move = RxString.ToCharArray(6, 2)
-        Dim someString As String = New String(move)
-        ReadOLEDEEPROM = someString
+        ReadOLEDEEPROM = RxString.Substring(6, 2)
         SerialTransmissionFlag = False
         ResetPtr()
 
@@ -418,13 +386,8 @@ Partial Public Class frmMain
             If _100msCounter > 2 Then Return CheckSerialResponseTime()
         End While
 
-        Dim move(1) As Char
         ' In the shorter SXGA reply, the value is the first byte, at offset 0.
-        move = RxString.ToCharArray(0, 2)
-
-        Dim someString As String = New String(move)
-
-        ReadOLEDEEPROMSXGA = someString
+        ReadOLEDEEPROMSXGA = RxString.Substring(0, 2)
 
         SerialTransmissionFlag = False
 
@@ -468,12 +431,9 @@ Partial Public Class frmMain
         End While
 
 
-        Dim move(1) As Char
-        move = RxString.ToCharArray(6, 2)
-        Dim someString As String = New String(move)
         Dim returnByte As Byte
         ' Two hex characters give at most 255, which fits the Byte.
-        returnByte = Hex2Dec(someString)
+        returnByte = Hex2Dec(RxString.Substring(6, 2))
         SerialTransmissionFlag = False
         ResetPtr()
         Return returnByte
@@ -518,11 +478,8 @@ Partial Public Class frmMain
         End While
 
 
-        Dim move(1) As Char
-        move = RxString.ToCharArray(0, 2)
-        Dim someString As String = New String(move)
         Dim returnByte As Byte
-        returnByte = Hex2Dec(someString)
+        returnByte = Hex2Dec(RxString.Substring(0, 2))
         SerialTransmissionFlag = False
 
         Return returnByte
@@ -565,12 +522,8 @@ Partial Public Class frmMain
 
         End While
 
-        Dim move(1) As Char
-        move = RxString.ToCharArray(9, 2)
-        Dim someString As String = New String(move)
-
         SerialTransmissionFlag = False
-        Return someString
+        Return RxString.Substring(9, 2)
 
 
     End Function
@@ -614,11 +567,8 @@ Partial Public Class frmMain
         End While
 
 
-        Dim move(1) As Char
         ' Write replies are read from offset 9, the fourth byte, not offset 6 as in the reads.
-        move = RxString.ToCharArray(9, 2)
-        Dim someString As String = New String(move)
-        WriteRegister = someString
+        WriteRegister = RxString.Substring(9, 2)
 
 
         SerialTransmissionFlag = False
@@ -667,10 +617,7 @@ Partial Public Class frmMain
             If _100msCounter > 2 Then Return CheckSerialResponseTime()
         End While
 
-        Dim move(1) As Char
-        move = RxString.ToCharArray(9, 2)
-        Dim someString As String = New String(move)
-        WriteRegisterXGA = someString
+        WriteRegisterXGA = RxString.Substring(9, 2)
         EnableBtns()
         SerialTransmissionFlag = False
 
@@ -714,11 +661,8 @@ Partial Public Class frmMain
         End While
 
 
-        Dim move(1) As Char
         ' FPGA write replies are read from offset 6, like the reads.
-        move = RxString.ToCharArray(6, 2)
-        Dim someString As String = New String(move)
-        WriteFPGARegister = someString
+        WriteFPGARegister = RxString.Substring(6, 2)
 
 
         SerialTransmissionFlag = False
@@ -769,12 +713,7 @@ Partial Public Class frmMain
             If _100msCounter > 8 Then Return CheckSerialResponseTime()
         End While
 
-
-        Dim move(1) As Char
-        move = RxString.ToCharArray(6, 2)
-        Dim someString As String = New String(move)
-
-        WriteGammaRegister = someString
+        WriteGammaRegister = RxString.Substring(6, 2)
 
         SerialTransmissionFlag = False
 
@@ -823,15 +762,15 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim move(1) As Char
+        Dim digits(1) As Char
 
         txt = ""
         If RxString = "" Then
 
         Else
-            move = RxString.ToCharArray(6, 2)
+            digits = RxString.ToCharArray(6, 2)
             ' The two reply characters are joined with a dot, so "12" becomes "1.2".
-            txt = move(0) & "." & move(1)
+            txt = digits(0) & "." & digits(1)
         End If
 
         ReadFWVersion = txt
@@ -872,7 +811,6 @@ Partial Public Class frmMain
             End If
         End While
 
-        Dim move(1) As Char
         Dim txt As String
         Dim char_pos As Integer
 
@@ -881,8 +819,7 @@ Partial Public Class frmMain
         ' 61 boxes, reading offsets 0 through 180.
         For ix As Integer = 0 To RegistersCount
 
-            move = RxString.ToCharArray(char_pos, 2)
-            txt = New String(move)
+            txt = RxString.Substring(char_pos, 2)
             ' A register returned as "FF" is displayed as "00".
             If txt = "FF" Then txt = "00"
             txtBoxArray(ix).Text = txt
@@ -900,7 +837,7 @@ Partial Public Class frmMain
     Private Sub btnUpdateLUT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdateLUT.Click
         If SerialTransmissionFlag = True Then Exit Sub
         ' Nothing is sent until a product has been chosen.
-        If IsProductSelected() = 0 Then Exit Sub
+        If Not IsProductSelected() Then Exit Sub
 
         DisableBtns()
 
@@ -941,17 +878,13 @@ Partial Public Class frmMain
 
         End While
 
-        Dim move(1) As Char
-        move = RxString.ToCharArray(6, 2)
-        Dim someString As String = New String(move)
-
         EnableBtns()
         SerialTransmissionFlag = False
 
 
     End Sub
     Private Sub btnSendCommand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim char_array(8) As Char, someString As String
+        Dim char_array(8) As Char, commandText As String
         If SerialTransmissionFlag = True Then Exit Sub
         SerialTransmissionFlag = True
         char_array(0) = "C"
@@ -964,8 +897,8 @@ Partial Public Class frmMain
         char_array(7) = Chr(0)
         char_array(8) = Chr(0)
 
-        someString = New String(char_array)
-        SerialPort1.Write(someString)
+        commandText = New String(char_array)
+        SerialPort1.Write(commandText)
 
         SerialTransmissionFlag = False
     End Sub

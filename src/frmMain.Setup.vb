@@ -519,7 +519,7 @@ Partial Public Class frmMain
 
     Private Function ReadI2C(ByVal dev As Integer) As String
         Dim SerialCmd(9) As Byte
-        Dim RegAddr As String
+        Dim RegValue As String
 
         ' Refuses to start while another transfer is in progress, so two commands never interleave
         ' on the port.
@@ -576,15 +576,13 @@ Partial Public Class frmMain
 
         '---------------------------------------------------------------------
 
-        Dim mychar(1) As Char
         ' Takes characters 6 and 7 of the reply text; the reply must be at least 8 characters or
         ' this throws.
-        mychar = RxString.ToCharArray(6, 2) 'Register content
-        RegAddr = New String(mychar)
+        RegValue = RxString.Substring(6, 2) 'Register content
 
         SerialTransmissionFlag = False
 
-        Return RegAddr
+        Return RegValue
 
     End Function
 
