@@ -274,7 +274,7 @@ Partial Public Class frmMain
     ''' Bound to MouseClick rather than CheckedChanged, so unchecking the other box in code does not
     ''' fire its handler and send a second command.
     ''' </summary>
-    Private Sub CheckBox2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox2.MouseClick
+    Private Sub CheckBox2_MouseClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox2.MouseClick
         ExpectedByteCount = 7
         ' Nothing is sent while I2cAddress is True.
         If I2cAddress Then Exit Sub
@@ -311,7 +311,7 @@ Partial Public Class frmMain
         SerialTransmissionFlag = False
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox1.MouseClick
+    Private Sub CheckBox1_MouseClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox1.MouseClick
         ExpectedByteCount = 7
         If I2cAddress Then Exit Sub
         CheckBox2.Checked = False

@@ -422,8 +422,8 @@ Partial Public Class frmMain
                 Application.DoEvents()
                 If _100msCounter > 12 Then Exit Sub
             Loop
-            ' &H64 is a 100 ms pause after each of the two leading commands.
-            Thread.Sleep(&H64)
+            ' A 100 ms pause after each of the two leading commands.
+            Thread.Sleep(100)
         Next
 
         'Serial Number, Lot Number, and Wafer Number

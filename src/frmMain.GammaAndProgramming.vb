@@ -565,7 +565,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub writeProgram()
-        Dim q As Boolean
+        Dim blockHasData As Boolean
         Dim I As Long
         Dim num As Integer
         Dim J As Integer
@@ -586,18 +586,18 @@ Partial Public Class frmMain
             If (num = 0) Then
                 num = 16
             End If
-            q = False
+            blockHasData = False
 
 
             For J = 0 To 63
                 If (mem(I + J) <> 255) Then
-                    q = True
+                    blockHasData = True
 
                     Exit For
                 End If
             Next
 
-            If (q) Then
+            If (blockHasData) Then
 
 
                 With SerialPort1
@@ -674,7 +674,7 @@ Partial Public Class frmMain
         End If
         'SerialPort forced to Open
 
-        Connected = btnConnect()
+        Connected = ConnectToBootloader()
         Application.DoEvents()
         If Connected = False Then
             MsgBox("You must be connected to the bootloader first")
@@ -687,15 +687,15 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Function btnConnect() As Boolean
+    Private Function ConnectToBootloader() As Boolean
         Dim I As Integer
         Dim Pos As Integer
         Dim ss As String = ""
         Dim GotA As Boolean = False
-        Dim pompa As Single
+        Dim polls As Single
 
         With SerialPort1
-            btnConnect = False
+            ConnectToBootloader = False
             ' "E" is sent up to 20 times. Each attempt polls up to 20 more reads, 30 ms apart, for
             ' an "A" in the reply. If none arrives, the port is closed.
             For I = 1 To 20
@@ -703,15 +703,15 @@ Partial Public Class frmMain
                 SerialPort1.Write("E")
                 Threading.Thread.Sleep(30)
                 Application.DoEvents()
-                pompa = 0
+                polls = 0
                 Threading.Thread.Sleep(30)
                 ss = SerialPort1.ReadExisting
                 Msgs.Text = Msgs.Text & ss & ", "
                 Application.DoEvents()
-                While ((InStr(ss, "A") = 0) And (pompa < 20))
+                While ((InStr(ss, "A") = 0) And (polls < 20))
                     Application.DoEvents()
                     ss = SerialPort1.ReadExisting
-                    pompa = pompa + 1
+                    polls = polls + 1
                     Application.DoEvents()
                     Threading.Thread.Sleep(30)
                 End While
@@ -720,7 +720,7 @@ Partial Public Class frmMain
                 If (Pos > 0) Then
                     GotA = True
 
-                    btnConnect = True
+                    ConnectToBootloader = True
                     Exit For
 
                 End If
@@ -730,10 +730,10 @@ Partial Public Class frmMain
             If (GotA = False) Then
                 SerialPort1.Close()
                 Msgs.Text = Msgs.Text & "Not Connected"
-                btnConnect = False
+                ConnectToBootloader = False
             Else
                 Msgs.Text = Msgs.Text & "Connected" & vbCrLf
-                btnConnect = True
+                ConnectToBootloader = True
 
             End If
         End With

@@ -8,7 +8,7 @@ Partial Public Class frmMain
     ''' End stops the whole process at once, so any other open forms and pending serial work go with
     ''' this form; no later cleanup code runs.
     ''' </summary>
-    Private Sub frmMain_unLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.FormClosed
+    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.FormClosed
         End
     End Sub
 
@@ -454,7 +454,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub btnVGNRead_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnVGNRead.Click
+    Private Sub btnVGNRead_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnVGNRead.Click
         Dim sVrsp As String
         Dim i As Integer
 
