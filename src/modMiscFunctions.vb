@@ -4,7 +4,6 @@ Module modMiscFunctions
     ''' real result is always 0 to 255, which keeps 999 distinct from any valid byte.
     ''' </summary>
     Public Function Hex2Dec(ByVal hex As String) As Integer
-        Dim sum As Integer = 0
         Dim a As Integer = 0
         Dim b As Integer = 0
 
@@ -96,9 +95,7 @@ Module modMiscFunctions
         End If
 
         ' For example, "7F" gives 112 + 15 = 127.
-        sum = a + b
-
-        Return sum
+        Return a + b
 
     End Function
 
