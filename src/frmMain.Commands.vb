@@ -8,11 +8,6 @@ Partial Public Class frmMain
     ''' value.
     ''' </summary>
     Private Sub A2DReadbtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles A2DReadbtn.Click
-        Dim value1 As String
-        Dim value2 As String
-        Dim HighStr(1) As Char
-        Dim LowStr(1) As Char
-
         ExpectedByteCount = 7
         If Not SerialPort1.IsOpen Then SerialPort1.Open()
         SerialTransmissionFlag = True
@@ -51,12 +46,8 @@ Partial Public Class frmMain
 
         ' Each reply byte takes three characters ("XX "), so offsets 6 and 9 select the third and
         ' fourth bytes.
-        HighStr = RxString.ToCharArray(6, 2)
-        LowStr = RxString.ToCharArray(9, 2)
-        value1 = New String(HighStr)
-        value2 = New String(LowStr)
         ' High byte times 256 plus low byte: if Hex2Dec returns 1 and 44, the result is 300.
-        A2Ddata.Text = Hex2Dec(value2) + (Hex2Dec(value1) * 256)
+        A2Ddata.Text = Hex2Dec(RxString.Substring(9, 2)) + (Hex2Dec(RxString.Substring(6, 2)) * 256)
         SerialTransmissionFlag = False
 
     End Sub
